@@ -510,7 +510,7 @@ subErr:
         ' fresh form.
         If Not frmErrorReport Is Nothing Then frmErrorReport = Nothing
         If Not frmReportName Is Nothing Then frmReportName = Nothing
-        If Not frmViews Is Nothing Then frmViews = Nothing
+        If Not frmPredefinedViews Is Nothing Then frmPredefinedViews = Nothing
 
         ' The views are emptied before their structure trees are cleared and the cube's data
         ' source is detached.

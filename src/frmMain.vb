@@ -9,6 +9,170 @@ Partial Public Class frmMain
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
+    'NOTE: The following procedure is required by the Windows Form Designer
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Me.TolapCube1 = New RadarSoft.WinForms.Desktop.TOLAPCube
+        Me.tcOLAP = New System.Windows.Forms.TabControl
+        Me.tabGrid = New System.Windows.Forms.TabPage
+        Me.TolapGrid1 = New RadarSoft.WinForms.Grid.TOLAPGrid
+        Me.tabChart = New System.Windows.Forms.TabPage
+        Me.TolapChart1 = New RadarSoft.WinForms.GridChart.TOLAPChart
+        Me.MenuStrip1 = New System.Windows.Forms.MenuStrip
+        Me.OptionsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.LoadReportViewFromFileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.SaveOLAPViewAsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.GenerateOfflineCubeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.SaveCubeUncompressedToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.LoadOfflineCubeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.CloseCubeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.ExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.ViewsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.PredefinedViewsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.EmptyChartGridToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.SynchronizeChartGridToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.tsOLAP = New System.Windows.Forms.ToolStrip
+        Me.tsOpenSchema = New System.Windows.Forms.ToolStripButton
+        Me.tsOpenView = New System.Windows.Forms.ToolStripButton
+        Me.tsSaveView = New System.Windows.Forms.ToolStripButton
+        Me.tsPredefinedViews = New System.Windows.Forms.ToolStripButton
+        Me.tsResetChartGrid = New System.Windows.Forms.ToolStripButton
+        Me.tsSyncChartGrid = New System.Windows.Forms.ToolStripButton
+        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripSeparator
+        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripSeparator
+        Me.ToolStripMenuItem3 = New System.Windows.Forms.ToolStripSeparator
+        Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator
+        Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator
+        Me.sep1 = New System.Windows.Forms.ToolStripSeparator
+        Me.sep2 = New System.Windows.Forms.ToolStripSeparator
+        Me.sep3 = New System.Windows.Forms.ToolStripSeparator
+        Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
+        Me.SaveFileDialog1 = New System.Windows.Forms.SaveFileDialog
+        Me.ilReports = New System.Windows.Forms.ImageList(Me.components)
+        Me.tcOLAP.SuspendLayout()
+        Me.MenuStrip1.SuspendLayout()
+        Me.tsOLAP.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'MenuStrip1
+        '
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OptionsToolStripMenuItem, Me.ViewsToolStripMenuItem})
+        Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
+        Me.MenuStrip1.Name = "MenuStrip1"
+        Me.MenuStrip1.Size = New System.Drawing.Size(1000, 24)
+        Me.OptionsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.LoadReportViewFromFileToolStripMenuItem, Me.SaveOLAPViewAsToolStripMenuItem, Me.ToolStripMenuItem1, Me.GenerateOfflineCubeToolStripMenuItem, Me.SaveCubeUncompressedToolStripMenuItem, Me.LoadOfflineCubeToolStripMenuItem, Me.ToolStripMenuItem2, Me.CloseCubeToolStripMenuItem, Me.ToolStripMenuItem3, Me.ExitToolStripMenuItem})
+        Me.ViewsToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.PredefinedViewsToolStripMenuItem, Me.ToolStripSeparator1, Me.EmptyChartGridToolStripMenuItem, Me.ToolStripSeparator2, Me.SynchronizeChartGridToolStripMenuItem})
+        Me.OptionsToolStripMenuItem.Name = "OptionsToolStripMenuItem"
+        Me.OptionsToolStripMenuItem.Text = "&Options"
+        Me.LoadReportViewFromFileToolStripMenuItem.Name = "LoadReportViewFromFileToolStripMenuItem"
+        Me.LoadReportViewFromFileToolStripMenuItem.Text = "Load Report View From File..."
+        Me.SaveOLAPViewAsToolStripMenuItem.Name = "SaveOLAPViewAsToolStripMenuItem"
+        Me.SaveOLAPViewAsToolStripMenuItem.Text = "Save OLAP View As..."
+        Me.GenerateOfflineCubeToolStripMenuItem.Name = "GenerateOfflineCubeToolStripMenuItem"
+        Me.GenerateOfflineCubeToolStripMenuItem.Text = "Generate Offline Cube..."
+        Me.SaveCubeUncompressedToolStripMenuItem.Name = "SaveCubeUncompressedToolStripMenuItem"
+        Me.SaveCubeUncompressedToolStripMenuItem.Text = "Save Cube Uncompressed..."
+        Me.LoadOfflineCubeToolStripMenuItem.Name = "LoadOfflineCubeToolStripMenuItem"
+        Me.LoadOfflineCubeToolStripMenuItem.Text = "Load Offline Cube..."
+        Me.CloseCubeToolStripMenuItem.Name = "CloseCubeToolStripMenuItem"
+        Me.CloseCubeToolStripMenuItem.Text = "Close Cube"
+        Me.ExitToolStripMenuItem.Name = "ExitToolStripMenuItem"
+        Me.ExitToolStripMenuItem.Text = "E&xit"
+        Me.ViewsToolStripMenuItem.Name = "ViewsToolStripMenuItem"
+        Me.ViewsToolStripMenuItem.Text = "&Views"
+        Me.PredefinedViewsToolStripMenuItem.Name = "PredefinedViewsToolStripMenuItem"
+        Me.PredefinedViewsToolStripMenuItem.Text = "Pre-defined Views..."
+        Me.EmptyChartGridToolStripMenuItem.Name = "EmptyChartGridToolStripMenuItem"
+        Me.EmptyChartGridToolStripMenuItem.Text = "Empty Chart/Grid"
+        Me.SynchronizeChartGridToolStripMenuItem.Name = "SynchronizeChartGridToolStripMenuItem"
+        Me.SynchronizeChartGridToolStripMenuItem.Text = "Synchronize Chart/Grid"
+        '
+        'tsOLAP
+        '
+        Me.tsOLAP.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsOpenSchema, Me.sep1, Me.tsOpenView, Me.tsSaveView, Me.sep2, Me.tsPredefinedViews, Me.sep3, Me.tsResetChartGrid, Me.tsSyncChartGrid})
+        Me.tsOLAP.Location = New System.Drawing.Point(0, 24)
+        Me.tsOLAP.Name = "tsOLAP"
+        Me.tsOLAP.Size = New System.Drawing.Size(1000, 25)
+        Me.tsOpenSchema.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsOpenSchema.Name = "tsOpenSchema"
+        Me.tsOpenSchema.Text = "Load Offline Cube"
+        Me.tsOpenView.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsOpenView.Name = "tsOpenView"
+        Me.tsOpenView.Text = "Load Report View"
+        Me.tsSaveView.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsSaveView.Name = "tsSaveView"
+        Me.tsSaveView.Text = "Save OLAP View"
+        Me.tsPredefinedViews.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsPredefinedViews.Name = "tsPredefinedViews"
+        Me.tsPredefinedViews.Text = "Pre-defined Views"
+        Me.tsResetChartGrid.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsResetChartGrid.Name = "tsResetChartGrid"
+        Me.tsResetChartGrid.Text = "Empty Chart/Grid"
+        Me.tsSyncChartGrid.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
+        Me.tsSyncChartGrid.Name = "tsSyncChartGrid"
+        Me.tsSyncChartGrid.Text = "Synchronize Chart/Grid"
+        '
+        'tcOLAP
+        '
+        Me.tcOLAP.Controls.Add(Me.tabGrid)
+        Me.tcOLAP.Controls.Add(Me.tabChart)
+        Me.tcOLAP.Location = New System.Drawing.Point(0, 49)
+        Me.tcOLAP.Name = "tcOLAP"
+        Me.tcOLAP.SelectedIndex = 0
+        Me.tcOLAP.Size = New System.Drawing.Size(994, 640)
+        Me.tcOLAP.TabIndex = 0
+        '
+        'tabGrid
+        '
+        Me.tabGrid.Controls.Add(Me.TolapGrid1)
+        Me.tabGrid.Name = "tabGrid"
+        Me.tabGrid.Text = "Grid"
+        '
+        'TolapGrid1
+        '
+        Me.TolapGrid1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TolapGrid1.Name = "TolapGrid1"
+        '
+        'tabChart
+        '
+        Me.tabChart.Controls.Add(Me.TolapChart1)
+        Me.tabChart.Name = "tabChart"
+        Me.tabChart.Text = "Chart"
+        '
+        'TolapChart1
+        '
+        Me.TolapChart1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TolapChart1.Name = "TolapChart1"
+        '
+        'ilReports
+        '
+        Me.ilReports.ColorDepth = System.Windows.Forms.ColorDepth.Depth24Bit
+        Me.ilReports.ImageSize = New System.Drawing.Size(16, 16)
+        '
+        'frmMain
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(1000, 720)
+        Me.Controls.Add(Me.tcOLAP)
+        Me.Controls.Add(Me.tsOLAP)
+        Me.Controls.Add(Me.MenuStrip1)
+        Me.MainMenuStrip = Me.MenuStrip1
+        Me.Name = "frmMain"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Team TimeSheet OLAP Statistics"
+        Me.tcOLAP.ResumeLayout(False)
+        Me.MenuStrip1.ResumeLayout(False)
+        Me.MenuStrip1.PerformLayout()
+        Me.tsOLAP.ResumeLayout(False)
+        Me.tsOLAP.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+
     Private objGeneralSettings As cGeneralSettings
     Private Const DB_ACCESS = "TeamTimeSheet.mdb"
     Const TEAMPROJECTSADMIN = "TeamTimeSheetManager.exe"
