@@ -8,7 +8,7 @@ Public Class frmChooseStatistics
     ' -1 if cancel pressed
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         intSelectedOption = -1
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
@@ -18,6 +18,6 @@ Public Class frmChooseStatistics
         ElseIf optAppointment.Checked = True Then
             intSelectedOption = 1
         End If
-        Me.Hide()
+        Me.Close()
     End Sub
 End Class

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Dialog for picking one predefined view. The caller reads SelectedViewKey once the form hides.
+''' Dialog for picking one predefined view. The caller reads SelectedViewKey once the form closes.
 ''' </summary>
 Public Class frmPredefinedViews
 
@@ -8,7 +8,7 @@ Public Class frmPredefinedViews
 #Region "Class Declarations"
 
     ''' <summary>
-    ''' Text of the chosen row, or empty when nothing was chosen. Hide keeps the instance, so this
+    ''' Text of the chosen row, or empty when nothing was chosen. Closing a dialog keeps the instance, so this
     ''' stays readable.
     ''' </summary>
     Public SelectedViewKey As String
@@ -126,14 +126,14 @@ Err_Handler:
                 Me.Visible = True
                 Exit Sub
             End If
-            Me.Hide()
+            Me.Close()
         End If
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         ' An empty key tells the caller no view was chosen.
         SelectedViewKey = ""
-        Me.Hide()
+        Me.Close()
     End Sub
 
     ''' <summary>
@@ -147,7 +147,7 @@ Err_Handler:
                 Me.Visible = True
                 Exit Sub
             End If
-            Me.Hide()
+            Me.Close()
         End If
     End Sub
 End Class

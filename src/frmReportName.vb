@@ -7,7 +7,7 @@ Public Class frmReportName
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         strReportName = ""
-        Me.Hide()
+        Me.Close()
     End Sub
 
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
@@ -18,6 +18,6 @@ Public Class frmReportName
             Exit Sub
         End If
 
-        Me.Hide()
+        Me.Close()
     End Sub
 End Class
