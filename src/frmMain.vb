@@ -152,8 +152,6 @@ Partial Public Class frmMain
         '
         'frmMain
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
-        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(1000, 720)
         Me.Controls.Add(Me.tcOLAP)
         Me.Controls.Add(Me.tsOLAP)
