@@ -1,0 +1,78 @@
+Imports Microsoft.Win32
+
+''' <summary>Job 1 and 2: the program started as a user starts it, seen and answered with xdotool.</summary>
+Public Class StartTests
+
+    Private Const KEY As String = "Software\PeldeNor\TTO"
+
+    Private Shared Function XDoTool(ByVal args As String) As String
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output.Trim()
+        End Using
+    End Function
+
+    ''' <summary>The first visible window of that name, waiting up to 30 s; "" for none.</summary>
+    Private Shared Function WindowNamed(ByVal name As String, Optional ByVal seconds As Integer = 30) As String
+        For i As Integer = 1 To seconds * 4
+            Dim found As String = XDoTool("search --onlyvisible --name """ & name & """").Split(ControlChars.Lf)(0)
+            If found <> "" Then Return found
+            Threading.Thread.Sleep(250)
+        Next
+        Return ""
+    End Function
+
+    Private Shared Function StartProgram(ByVal allowTasks As String, ByVal allowAppointments As String, Optional ByVal args As String = "") As Process
+        WriteToRegistry(RegistryHive.CurrentUser, KEY, "AllowTaskItems", allowTasks)
+        WriteToRegistry(RegistryHive.CurrentUser, KEY, "AllowAppointmentItems", allowAppointments)
+        WriteToRegistry(RegistryHive.CurrentUser, KEY, "DBConnectionString", NewDatabase())
+        Return Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TeamTimeSheetOLAP.exe") & """ " & args) With {.UseShellExecute = False})
+    End Function
+
+    <Fact>
+    Sub NeitherItemTypeAllowedShowsItsMessageAndEnds()
+        Using program As Process = StartProgram("0", "0")
+            Try
+                Dim box As String = WindowNamed("TeamTimeSheetOLAP")
+                Assert.NotEqual("", box)
+                XDoTool("key --window " & box & " Return")
+                Assert.True(program.WaitForExit(20000))
+            Finally
+                If Not program.HasExited Then program.Kill()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub BothTypesAllowedAskWhichAndCancelEnds()
+        Using program As Process = StartProgram("1", "1")
+            Try
+                Dim dialog As String = WindowNamed("Choose Statistics")
+                Assert.NotEqual("", dialog)
+                XDoTool("mousemove --window " & dialog & " 300 145 click 1")
+                Assert.True(program.WaitForExit(20000))
+            Finally
+                If Not program.HasExited Then program.Kill()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub CommandLineConnectionOpensTheMainWindowWithTheTaskCube()
+        ' "/" for "\", which the argument parser would read as an escape; spaces as the manager writes them.
+        Dim conn As String = ConnectionFor(NewDatabase()).Replace("\", "/")
+        Using program As Process = StartProgram("1", "0", conn.Replace(" ", "_SPACE_") & "|1|Alice_SPACE_Admin")
+            Try
+                Assert.NotEqual("", WindowNamed("Team TimeSheet OLAP Statistics"))
+                Threading.Thread.Sleep(2000)
+                Assert.Equal("", WindowNamed("Error Report", 1))
+                Assert.Equal("", WindowNamed("TeamTimeSheetOLAP", 1))
+                Assert.False(program.HasExited)
+            Finally
+                If Not program.HasExited Then program.Kill()
+            End Try
+        End Using
+    End Sub
+
+End Class
