@@ -30,13 +30,13 @@ Public Class StartTests
         Return Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TeamTimeSheetOLAP.exe") & """ " & args) With {.UseShellExecute = False})
     End Function
 
-    <Fact>
-    Sub NeitherItemTypeAllowedShowsItsMessageAndEnds()
-        Using program As Process = StartProgram("0", "0")
+    ''' <summary>Starts the program, answers the window of that name, and expects the program to end.</summary>
+    Private Shared Sub AnswerAndExpectEnd(ByVal allowTasks As String, ByVal allowAppointments As String, ByVal windowName As String, ByVal answer As String)
+        Using program As Process = StartProgram(allowTasks, allowAppointments)
             Try
-                Dim box As String = WindowNamed("TeamTimeSheetOLAP")
-                Assert.NotEqual("", box)
-                XDoTool("key --window " & box & " Return")
+                Dim window As String = WindowNamed(windowName)
+                Assert.NotEqual("", window)
+                XDoTool(String.Format(answer, window))
                 Assert.True(program.WaitForExit(20000))
             Finally
                 If Not program.HasExited Then program.Kill()
@@ -45,17 +45,13 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Sub NeitherItemTypeAllowedShowsItsMessageAndEnds()
+        AnswerAndExpectEnd("0", "0", "TeamTimeSheetOLAP", "key --window {0} Return")
+    End Sub
+
+    <Fact>
     Sub BothTypesAllowedAskWhichAndCancelEnds()
-        Using program As Process = StartProgram("1", "1")
-            Try
-                Dim dialog As String = WindowNamed("Choose Statistics")
-                Assert.NotEqual("", dialog)
-                XDoTool("mousemove --window " & dialog & " 300 145 click 1")
-                Assert.True(program.WaitForExit(20000))
-            Finally
-                If Not program.HasExited Then program.Kill()
-            End Try
-        End Using
+        AnswerAndExpectEnd("1", "1", "Choose Statistics", "mousemove --window {0} 300 145 click 1")
     End Sub
 
     <Fact>

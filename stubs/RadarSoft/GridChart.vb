@@ -16,12 +16,6 @@ Namespace RadarSoft.WinForms.Grid
         Protected Overrides Sub ShowCells()
             dgvCells.DataSource = Cells
         End Sub
-
-        Private Shared Function Number(ByVal cell As Object) As Double
-            Dim result As Double
-            Double.TryParse(CStr(cell), Globalization.NumberStyles.Any, Globalization.CultureInfo.CurrentCulture, result)
-            Return result
-        End Function
     End Class
 
 End Namespace
