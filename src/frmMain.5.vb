@@ -194,8 +194,9 @@ ErrorHand:
 40:         .FilterIndex = 0
 50:
 60:         .OverwritePrompt = True
-70:         .ShowDialog()
-80:         strSaveFilePath = .FileName
+70:         If .ShowDialog() = DialogResult.OK Then
+80:             strSaveFilePath = .FileName
+            End If
         End With
 
 100:    ShowSaveOfflineCubeToFile = strSaveFilePath
@@ -228,8 +229,9 @@ ErrorHand:
 40:             .FilterIndex = 0
 50:             .Multiselect = False
 60:
-70:             .ShowDialog()
-80:             strOpenFilePath = .FileName
+70:             If .ShowDialog() = DialogResult.OK Then
+80:                 strOpenFilePath = .FileName
+                End If
             End With
         Else
 81:         strOpenFilePath = strCubeFilePath
@@ -268,8 +270,9 @@ ErrorHand:
 40:         .FilterIndex = 0
 50:         .Multiselect = False
 60:
-70:         .ShowDialog()
-80:         strOpenFilePath = .FileName
+70:         If .ShowDialog() = DialogResult.OK Then
+80:             strOpenFilePath = .FileName
+            End If
         End With
 
 100:    If strOpenFilePath <> "" Then
@@ -295,8 +298,9 @@ ErrorHand:
 40:         .FilterIndex = 0
 50:
 60:         .OverwritePrompt = True
-70:         .ShowDialog()
-80:         strSaveFilePath = .FileName
+70:         If .ShowDialog() = DialogResult.OK Then
+80:             strSaveFilePath = .FileName
+            End If
         End With
 
 100:    ShowSaveReportViewToFile = strSaveFilePath
@@ -329,7 +333,7 @@ ErrorHand:
     ''' gives "Arial,9,1,3".
     ''' </summary>
     Private Function FontToString(ByVal oFont As Font) As String
-        Return oFont.FontFamily.Name & "," & oFont.SizeInPoints & "," & CInt(oFont.Style) & "," & CInt(oFont.Unit)
+        Return oFont.FontFamily.Name & "," & Str(oFont.SizeInPoints).Trim() & "," & CInt(oFont.Style) & "," & CInt(oFont.Unit)
     End Function
 
     ''' <summary>
@@ -339,8 +343,8 @@ ErrorHand:
     Private Function GetFontFromString(ByVal strFontString As String) As Font
         Dim arrSplit As Object = Split(strFontString, ",")
         Dim strFontFamilyName As String = CStr(arrSplit(0))
-        ' CInt rounds the size to a whole number, so "9.75" comes back as 10.
-        Dim floatFontSize As Single = CInt(arrSplit(1))
+        ' Val reads the size with "." as the decimal separator, as FontToString writes it.
+        Dim floatFontSize As Single = Val(arrSplit(1))
         Dim strFontStyle As Integer = CInt(arrSplit(2))
         Return New Font(strFontFamilyName, floatFontSize, CType(strFontStyle, FontStyle), CType(CInt(arrSplit(3)), GraphicsUnit))
     End Function

@@ -92,6 +92,11 @@ Public Class JobTests
         AnswerFileDialog(form.SaveFileDialog1, file)
         form.SaveOLAPViewAsToolStripMenuItem.PerformClick()
         Assert.True(IO.File.Exists(file))
+        Dim saved As String = IO.File.ReadAllText(file)
+        form.subGridreports("Total Time per Member")
+        AnswerFileDialog(form.SaveFileDialog1, Nothing)
+        form.tsSaveView.PerformClick()
+        Assert.Equal(saved, IO.File.ReadAllText(file))
         form.EmptyChartGridToolStripMenuItem.PerformClick()
         Assert.Empty(Shown(form.TolapGrid1))
         Assert.Empty(Shown(form.TolapChart1))
@@ -99,6 +104,10 @@ Public Class JobTests
         form.LoadReportViewFromFileToolStripMenuItem.PerformClick()
         Assert.Equal(expected, Shown(form.TolapGrid1))
         Assert.NotEmpty(Shown(form.TolapChart1))
+        form.EmptyChartGridToolStripMenuItem.PerformClick()
+        AnswerFileDialog(form.OpenFileDialog1, Nothing)
+        form.tsOpenView.PerformClick()
+        Assert.Empty(Shown(form.TolapGrid1))
     End Sub
 
     <Fact>
@@ -138,6 +147,13 @@ Public Class JobTests
             other.tsOpenSchema.PerformClick()
             other.subGridreports("Total Time per Member")
             Assert.Equal({"Alice Admin=7", "Bob Member=9.5", "Carol Member=3"}, Shown(other.TolapGrid1))
+            AnswerFileDialog(other.OpenFileDialog1, Nothing)
+            other.LoadOfflineCubeToolStripMenuItem.PerformClick()
+            Assert.Equal({"Alice Admin=7", "Bob Member=9.5", "Carol Member=3"}, Shown(other.TolapGrid1))
+            IO.File.Delete(file)
+            AnswerFileDialog(form.SaveFileDialog1, Nothing)
+            item.PerformClick()
+            Assert.False(IO.File.Exists(file))
         Next
     End Sub
 
@@ -175,6 +191,18 @@ Public Class JobTests
         Assert.Equal("Monthly", again.TolapGrid1.OLAPExport.Options.Title)
         Assert.Equal("Alice", again.TolapChart1.OLAPExport.Options.Author)
         Assert.Equal(12, again.TolapGrid1.OLAPExport.Options.CellDataView.Font.SizeInPoints)
+        ' A font size with a fraction, where the decimal separator is a comma.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            form.TolapChart1.OLAPExport.Options.CellMemberView.Font = New Drawing.Font("Arial", 8.25F, Drawing.FontStyle.Bold)
+            CallPrivate(form, "SaveSettingsToRegistry")
+            CallPrivate(again, "ReadSettingsFromRegistry")
+            Dim font As Drawing.Font = again.TolapChart1.OLAPExport.Options.CellMemberView.Font
+            Assert.Equal({8.25F, Drawing.FontStyle.Bold, Drawing.GraphicsUnit.Point}, {font.SizeInPoints, font.Style, font.Unit})
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
     End Sub
 
     <Fact>

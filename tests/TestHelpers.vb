@@ -77,10 +77,11 @@ Module TestHelpers
         timer.Start()
     End Sub
 
-    ''' <summary>Answers the next file dialog with the given path.</summary>
+    ''' <summary>Answers the next file dialog with OK on the given path, or with Cancel for Nothing, as its buttons do.</summary>
     Sub AnswerFileDialog(ByVal dialog As FileDialog, ByVal fileName As String)
-        dialog.FileName = fileName
-        WhenShown(Function(f) f.GetType().Namespace = "System.Windows.Forms" AndAlso f.GetType().Name.Contains("Dialog"), Sub(f) f.Close())
+        If fileName IsNot Nothing Then dialog.FileName = fileName
+        WhenShown(Function(f) f.GetType().Namespace = "System.Windows.Forms" AndAlso f.GetType().Name.Contains("Dialog"),
+                  Sub(f) Call If(fileName Is Nothing, f.CancelButton, f.AcceptButton).PerformClick())
     End Sub
 
 End Module
