@@ -122,24 +122,24 @@ Partial Public Class frmMain
 180:                strTempDBConnection = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strTempDBConnection & "\TeamTimeSheet.mdb"
 190:            End If
 
+                'Check if the file is being run from the Outlook Addin module
+                Dim strTempAppPath As String
+
+210:            strTempAppPath = fncClearEndSlash(Application.StartupPath) & "\TeamTimeSheetManager.exe"
+
+220:            If My.Computer.FileSystem.FileExists(strTempAppPath) Then
+
+                    'The file COULD ONLY BE run internally from the exe module
+230:                strTempDBConnection = strTempDBConnection & "|1|"
+
+240:            Else
+
+                    'The file could be running independently
+250:                strTempDBConnection = strTempDBConnection & "|0|"
+
+260:            End If
+
 200:        End If
-
-            'Check if the file is being run from the Outlook Addin module
-            Dim strTempAppPath As String
-
-210:        strTempAppPath = fncClearEndSlash(Application.StartupPath) & "\TeamTimeSheetManager.exe"
-
-220:        If My.Computer.FileSystem.FileExists(strTempAppPath) Then
-
-                'The file COULD ONLY BE run internally from the exe module
-230:            strTempDBConnection = strTempDBConnection & "|1|"
-
-240:        Else
-
-                'The file could be running independently
-250:            strTempDBConnection = strTempDBConnection & "|0|"
-
-260:        End If
 
 270:    End If
 
@@ -206,6 +206,8 @@ Partial Public Class frmMain
 
                 Err.Clear()
 
+                On Error GoTo ErrHandler
+
             End If
 
 
@@ -230,8 +232,8 @@ Partial Public Class frmMain
 
 610:        Else
 
-                '#### ADMIN MODE IS ENFORCED  ############
-620:            blnAdminModeForStatistics = True
+                '#### ADMIN MODE IS ENFORCED FOR A REAL ADMINISTRATOR ############
+620:            blnAdminModeForStatistics = objGeneralSettings.AdminAccess
 
 630:        End If
 

@@ -55,6 +55,32 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Sub ManagerFlagGivesAMemberOnlyOwnItems()
+        Dim conn As String = ConnectionFor(NewDatabase()).Replace("\", "/")
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".offlinecube")
+        Using program As Process = StartProgram("1", "0", conn.Replace(" ", "_SPACE_") & "|1|Bob_SPACE_Member")
+            Try
+                Dim main As String = WindowNamed("Team TimeSheet OLAP Statistics")
+                ' Options > Save Cube Uncompressed...
+                XDoTool("mousemove --window " & main & " 46 14 click 1 sleep 1 mousemove --window " & main & " 104 113 click 1")
+                Assert.NotEqual("", WindowNamed("Save As"))
+                XDoTool("type """ & file & """")
+                XDoTool("key Return")
+                For i As Integer = 1 To 40
+                    If IO.File.Exists(file) Then Exit For
+                    Threading.Thread.Sleep(250)
+                Next
+                Threading.Thread.Sleep(500)
+                Dim cube As String = IO.File.ReadAllText(file)
+                Assert.Contains("<ReportedBy>Bob Member<", cube)
+                Assert.DoesNotContain("<ReportedBy>Alice Admin<", cube)
+            Finally
+                If Not program.HasExited Then program.Kill()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
     Sub CommandLineConnectionOpensTheMainWindowWithTheTaskCube()
         ' "/" for "\", which the argument parser would read as an escape; spaces as the manager writes them.
         Dim conn As String = ConnectionFor(NewDatabase()).Replace("\", "/")
