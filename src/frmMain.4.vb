@@ -155,6 +155,7 @@ Partial Public Class frmMain
         Exit Sub
 subErr:
 640:    Call modErrorHandling.subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "frmMain.ShowReportChartDynamic")
+        TolapChart1.EndUpdate()
     End Sub
 
 
@@ -220,6 +221,7 @@ subErr:
         Exit Sub
 subErr:
 480:    Call modErrorHandling.subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "frmMain.ShowReportGridDynamic")
+        TolapGrid1.EndUpdate()
     End Sub
     ''' <summary>
     ''' Loads a saved layout file and applies it to both the grid and the chart. A missing file does
@@ -260,7 +262,7 @@ subErr:
 230:                    objXMLNode = objXMLNodeList.Item(0).ChildNodes.Item(lngLoop1)
 240:                    objViewField = New cViewField()
 250:                    objViewField.FromText(objXMLNode.InnerText)
-260:                    If Trim(colHierarchy.dicList.Contains(objViewField.DisplayName)) <> "" Then
+260:                    If Not colHierarchy.dicList.Contains(objViewField.DisplayName) Then
 270:                        colHierarchy.dicList.Add(objViewField, objViewField.DisplayName)
 280:                    End If
 290:                Next
@@ -275,7 +277,7 @@ subErr:
 370:                    objXMLNode = objXMLNodeList.Item(0).ChildNodes.Item(lngLoop2)
 380:                    objViewField = New cViewField()
 390:                    objViewField.FromText(objXMLNode.InnerText)
-400:                    If Trim(colMeasure.dicList.Contains(objViewField.DisplayName)) <> "" Then
+400:                    If Not colMeasure.dicList.Contains(objViewField.DisplayName) Then
 420:                        colMeasure.dicList.Add(objViewField, objViewField.DisplayName)
 430:                    End If
                     Next

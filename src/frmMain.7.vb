@@ -189,6 +189,7 @@ L0:
 		' Erl() reports the nearest numeric label above the failing line, such as 180. The labels
 		' must stay in place for the error location to mean anything.
 		subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "fMain.ShowReportGrid2Dimensions1Measure")
+		TolapGrid1.EndUpdate()
 	End Sub
 
 	Public Sub ShowReportChart2Dimensions1Measure(ByVal colDimension As String, ByVal rowDimension As String, ByVal sMeasure As String, Optional ByVal blnRow As Boolean = False)
@@ -240,6 +241,7 @@ L0:
 L0:
 		' The chart and grid handlers pass different form-name prefixes in their location strings.
 		subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "frmMain.ShowReportChart2Dimensions1Measure")
+		TolapChart1.EndUpdate()
 	End Sub
 
 
