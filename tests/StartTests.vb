@@ -30,6 +30,15 @@ Public Class StartTests
         Return Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "TeamTimeSheetOLAP.exe") & """ " & args) With {.UseShellExecute = False})
     End Function
 
+    ''' <summary>
+    ''' Starts the program with the manager's command line for that user: "/" for "\", which the
+    ''' argument parser would read as an escape; spaces as the manager writes them.
+    ''' </summary>
+    Private Shared Function StartFromManager(ByVal user As String) As Process
+        Dim conn As String = ConnectionFor(NewDatabase()).Replace("\", "/")
+        Return StartProgram("1", "0", (conn & "|1|" & user).Replace(" ", "_SPACE_"))
+    End Function
+
     ''' <summary>Starts the program, answers the window of that name, and expects the program to end.</summary>
     Private Shared Sub AnswerAndExpectEnd(ByVal allowTasks As String, ByVal allowAppointments As String, ByVal windowName As String, ByVal answer As String)
         Using program As Process = StartProgram(allowTasks, allowAppointments)
@@ -56,9 +65,8 @@ Public Class StartTests
 
     <Fact>
     Sub ManagerFlagGivesAMemberOnlyOwnItems()
-        Dim conn As String = ConnectionFor(NewDatabase()).Replace("\", "/")
         Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".offlinecube")
-        Using program As Process = StartProgram("1", "0", conn.Replace(" ", "_SPACE_") & "|1|Bob_SPACE_Member")
+        Using program As Process = StartFromManager("Bob Member")
             Try
                 Dim main As String = WindowNamed("Team TimeSheet OLAP Statistics")
                 ' Options > Save Cube Uncompressed...
@@ -82,9 +90,7 @@ Public Class StartTests
 
     <Fact>
     Sub CommandLineConnectionOpensTheMainWindowWithTheTaskCube()
-        ' "/" for "\", which the argument parser would read as an escape; spaces as the manager writes them.
-        Dim conn As String = ConnectionFor(NewDatabase()).Replace("\", "/")
-        Using program As Process = StartProgram("1", "0", conn.Replace(" ", "_SPACE_") & "|1|Alice_SPACE_Admin")
+        Using program As Process = StartFromManager("Alice Admin")
             Try
                 Assert.NotEqual("", WindowNamed("Team TimeSheet OLAP Statistics"))
                 Threading.Thread.Sleep(2000)
