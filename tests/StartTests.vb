@@ -39,18 +39,26 @@ Public Class StartTests
         Return StartProgram("1", "0", (conn & "|1|" & user).Replace(" ", "_SPACE_"))
     End Function
 
-    ''' <summary>Starts the program, answers the window of that name, and expects the program to end.</summary>
-    Private Shared Sub AnswerAndExpectEnd(ByVal allowTasks As String, ByVal allowAppointments As String, ByVal windowName As String, ByVal answer As String)
-        Using program As Process = StartProgram(allowTasks, allowAppointments)
+    ''' <summary>Runs the checks on the started program, then ends it if it still runs.</summary>
+    Private Shared Sub WhileRunning(ByVal program As Process, ByVal checks As Action(Of Process))
+        Using program
             Try
-                Dim window As String = WindowNamed(windowName)
-                Assert.NotEqual("", window)
-                XDoTool(String.Format(answer, window))
-                Assert.True(program.WaitForExit(20000))
+                checks(program)
             Finally
                 If Not program.HasExited Then program.Kill()
             End Try
         End Using
+    End Sub
+
+    ''' <summary>Starts the program, answers the window of that name, and expects the program to end.</summary>
+    Private Shared Sub AnswerAndExpectEnd(ByVal allowTasks As String, ByVal allowAppointments As String, ByVal windowName As String, ByVal answer As String)
+        WhileRunning(StartProgram(allowTasks, allowAppointments),
+                     Sub(program)
+                         Dim window As String = WindowNamed(windowName)
+                         Assert.NotEqual("", window)
+                         XDoTool(String.Format(answer, window))
+                         Assert.True(program.WaitForExit(20000))
+                     End Sub)
     End Sub
 
     <Fact>
@@ -66,41 +74,35 @@ Public Class StartTests
     <Fact>
     Sub ManagerFlagGivesAMemberOnlyOwnItems()
         Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".offlinecube")
-        Using program As Process = StartFromManager("Bob Member")
-            Try
-                Dim main As String = WindowNamed("Team TimeSheet OLAP Statistics")
-                ' Options > Save Cube Uncompressed...
-                XDoTool("mousemove --window " & main & " 46 14 click 1 sleep 1 mousemove --window " & main & " 104 113 click 1")
-                Assert.NotEqual("", WindowNamed("Save As"))
-                XDoTool("type """ & file & """")
-                XDoTool("key Return")
-                For i As Integer = 1 To 40
-                    If IO.File.Exists(file) Then Exit For
-                    Threading.Thread.Sleep(250)
-                Next
-                Threading.Thread.Sleep(500)
-                Dim cube As String = IO.File.ReadAllText(file)
-                Assert.Contains("<ReportedBy>Bob Member<", cube)
-                Assert.DoesNotContain("<ReportedBy>Alice Admin<", cube)
-            Finally
-                If Not program.HasExited Then program.Kill()
-            End Try
-        End Using
+        WhileRunning(StartFromManager("Bob Member"),
+                     Sub(program)
+                         Dim main As String = WindowNamed("Team TimeSheet OLAP Statistics")
+                         ' Options > Save Cube Uncompressed...
+                         XDoTool("mousemove --window " & main & " 46 14 click 1 sleep 1 mousemove --window " & main & " 104 113 click 1")
+                         Assert.NotEqual("", WindowNamed("Save As"))
+                         XDoTool("type """ & file & """")
+                         XDoTool("key Return")
+                         For i As Integer = 1 To 40
+                             If IO.File.Exists(file) Then Exit For
+                             Threading.Thread.Sleep(250)
+                         Next
+                         Threading.Thread.Sleep(500)
+                         Dim cube As String = IO.File.ReadAllText(file)
+                         Assert.Contains("<ReportedBy>Bob Member<", cube)
+                         Assert.DoesNotContain("<ReportedBy>Alice Admin<", cube)
+                     End Sub)
     End Sub
 
     <Fact>
     Sub CommandLineConnectionOpensTheMainWindowWithTheTaskCube()
-        Using program As Process = StartFromManager("Alice Admin")
-            Try
-                Assert.NotEqual("", WindowNamed("Team TimeSheet OLAP Statistics"))
-                Threading.Thread.Sleep(2000)
-                Assert.Equal("", WindowNamed("Error Report", 1))
-                Assert.Equal("", WindowNamed("TeamTimeSheetOLAP", 1))
-                Assert.False(program.HasExited)
-            Finally
-                If Not program.HasExited Then program.Kill()
-            End Try
-        End Using
+        WhileRunning(StartFromManager("Alice Admin"),
+                     Sub(program)
+                         Assert.NotEqual("", WindowNamed("Team TimeSheet OLAP Statistics"))
+                         Threading.Thread.Sleep(2000)
+                         Assert.Equal("", WindowNamed("Error Report", 1))
+                         Assert.Equal("", WindowNamed("TeamTimeSheetOLAP", 1))
+                         Assert.False(program.HasExited)
+                     End Sub)
     End Sub
 
 End Class
