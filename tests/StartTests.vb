@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 
-''' <summary>Job 1 and 2: the program started as a user starts it, seen and answered with xdotool.</summary>
+''' <summary>The program started as a user starts it, seen and answered with xdotool.</summary>
 Public Class StartTests
 
     Private Const KEY As String = "Software\PeldeNor\TTO"

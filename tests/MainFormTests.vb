@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 
-''' <summary>One test a job of shared/design.md, through frmMain as the program joins it.</summary>
-Public Class JobTests
+''' <summary>Each task of the program once, through frmMain as the program joins it.</summary>
+Public Class MainFormTests
 
     Private ReadOnly dir As String = NewDatabase()
 
