@@ -18,7 +18,6 @@ Partial Public Class frmMain
 
         Dim vntConnectionArray As Object
         Dim strTempDBConnection As String
-        Dim strTempUserName As String
 
         Dim strTempDBName As String
 
@@ -29,47 +28,31 @@ Partial Public Class frmMain
 
         Dim strCurrentUserFromCommandline As String = ""
         strTempDBConnection = ""
-        strTempUserName = ""
         strTempDBName = ""
 
 
         '*** Reading Administrator Restriction Status *************
-        Const ROOT81 = &H80000001
-        Dim KeyName81 As String = "Software\PeldeNor\TTO"
+        Dim strAllowAppointmentItems As String
 
-        Const SubKey81 As String = "AllowAppointmentItems"
-
-        Dim strKeyValue81 As String
-
-        strKeyValue81 = ReadFromRegistry(ROOT81, KeyName81, SubKey81, "")
+        strAllowAppointmentItems = ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\TTO", "AllowAppointmentItems", "")
 
         '*** Reading Administrator Restriction Status *************
-        Const ROOT8111 = &H80000001
-        Dim KeyName8111 As String = "Software\PeldeNor\TTO"
+        Dim strAllowTaskItems As String
 
-        Const SubKey8111 As String = "AllowTaskItems"
-
-        Dim strKeyValue8111 As String
-
-        strKeyValue8111 = ReadFromRegistry(ROOT8111, KeyName8111, SubKey8111, "")
+        strAllowTaskItems = ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\TTO", "AllowTaskItems", "")
 
         '*** Reading Current User *************
-        Const ROOT8 = &H80000001
-        Dim KeyName8 As String = "Software\PeldeNor\TTO"
+        strCurrentUserFromCommandline = ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\TTO", "CurrentUser", "")
 
-        Const SubKey8 As String = "CurrentUser"
-
-        strCurrentUserFromCommandline = ReadFromRegistry(ROOT8, KeyName8, SubKey8, "")
-
-        If strKeyValue81 = "" Then
-            strKeyValue81 = "0"
+        If strAllowAppointmentItems = "" Then
+            strAllowAppointmentItems = "0"
         End If
 
-        If strKeyValue8111 = "" Then
-            strKeyValue8111 = "0"
+        If strAllowTaskItems = "" Then
+            strAllowTaskItems = "0"
         End If
 
-        If strKeyValue8111 = "0" And strKeyValue81 = "0" Then
+        If strAllowTaskItems = "0" And strAllowAppointmentItems = "0" Then
             MsgBox("No Statistics can be run because your manager has not specified reporting of either the task and appointment items!" & vbNewLine & "Refer to Advanced Options to enable reporting for at least one of the item type.", MsgBoxStyle.Critical)
             Call SubEnd()
         End If
@@ -86,18 +69,13 @@ Partial Public Class frmMain
 
 130:
         '*** Reading DB Choice *************
-        Const ROOT1 = &H80000001
-        Dim KeyName1 As String = "Software\PeldeNor\TTO"
+        Dim strDBChoice As String
 
-        Const SubKey1 As String = "DBChoice"
+        strDBChoice = ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\TTO", "DBChoice", "")
 
-        Dim strKeyValue1 As String
+140:    If strDBChoice = "" Then
 
-        strKeyValue1 = ReadFromRegistry(ROOT1, KeyName1, SubKey1, "")
-
-140:    If strKeyValue1 = "" Then
-
-            strKeyValue1 = 0
+            strDBChoice = 0
 
         End If
 
@@ -105,27 +83,19 @@ Partial Public Class frmMain
 
 150:
             'Get database connection source from registry
-            Const ROOT = &H80000001
-            Dim KeyName As String = "Software\PeldeNor\TTO"
-
-            Const SubKey As String = "DBConnectionString"
-
-            Dim strKeyValue As String
-
-            strKeyValue = ReadFromRegistry(ROOT, KeyName, SubKey, "")
-            strTempDBConnection = Trim(strKeyValue)
+            strTempDBConnection = Trim(ReadFromRegistry(Microsoft.Win32.RegistryHive.CurrentUser, "Software\PeldeNor\TTO", "DBConnectionString", ""))
 
             'If valid database connection is available then
 160:        If strTempDBConnection <> "" Then
 
-170:            If strKeyValue1 = 0 Then
-180:                strTempDBConnection = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strTempDBConnection & "\TeamTimeSheet.mdb"
+170:            If strDBChoice = 0 Then
+180:                strTempDBConnection = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & strTempDBConnection & "\" & DB_ACCESS
 190:            End If
 
                 'Check if the file is being run from the Outlook Addin module
                 Dim strTempAppPath As String
 
-210:            strTempAppPath = fncClearEndSlash(Application.StartupPath) & "\TeamTimeSheetManager.exe"
+210:            strTempAppPath = fncClearEndSlash(Application.StartupPath) & "\" & TEAMPROJECTSADMIN
 
 220:            If My.Computer.FileSystem.FileExists(strTempAppPath) Then
 
@@ -148,7 +118,7 @@ Partial Public Class frmMain
 
             'INPUT parameters format: strConnectionString & "|" & blnCalledByTTMOBJCanLoadManagerMainForm & "|" & strCurrentUser
 
-290:        If strKeyValue81 <> "0" And strKeyValue8111 <> "0" Then
+290:        If strAllowAppointmentItems <> "0" And strAllowTaskItems <> "0" Then
 
                 'Show the form to prompt the user to choose which type of statistics they'd like to validate
 300:            frmChooseStatistics.ShowDialog()
@@ -168,9 +138,9 @@ Partial Public Class frmMain
                 ' If the admin has set restriction on either tasks or appointments item
                 ' Then select an item automatically depending on the option
 
-390:            If strKeyValue81 <> "0" Then
+390:            If strAllowAppointmentItems <> "0" Then
 400:                blnRunTask = False
-410:            ElseIf strKeyValue8111 <> "0" Then
+410:            ElseIf strAllowTaskItems <> "0" Then
 420:                blnRunTask = True
 430:            End If
 
@@ -264,15 +234,13 @@ ErrHandler:
 
     Public Function EncodeParameterFriendly(ByVal strDBPath As String) As String
 
-        Dim strOut As String = Replace(strDBPath, " ", "*_*")
-        EncodeParameterFriendly = strOut
+        Return Replace(strDBPath, " ", "*_*")
 
     End Function
 
     Public Function DecodeParameterFriendly(ByVal strRawPath As String) As String
 
-        Dim strOut As String = Replace(strRawPath, "*_*", " ")
-        DecodeParameterFriendly = strOut
+        Return Replace(strRawPath, "*_*", " ")
 
     End Function
 
@@ -291,8 +259,8 @@ ErrHandler:
 180:
         Dim fieldMeasure As TCubeMeasure
 
-        Dim newHierarchy As TCubeHierarchy
-        Dim newHierarchy1 As TCubeHierarchy
+        Dim objProjectHierarchy As TCubeHierarchy
+        Dim objActivityHierarchy As TCubeHierarchy
 
         Dim strSQL As String = ""
 
@@ -472,11 +440,11 @@ ErrHandler:
 
 
                 'Add Dimensions and Hierarchies
-1030:           newHierarchy1 = .AddHierarchy("Projects", objTable, "ActivityValue", "", "Activity")
+1030:           objActivityHierarchy = .AddHierarchy("Projects", objTable, "ActivityValue", "", "Activity")
 
-1040:           newHierarchy = .AddHierarchy("Projects", objTable, "ProjectValue", "", "Project")
+1040:           objProjectHierarchy = .AddHierarchy("Projects", objTable, "ProjectValue", "", "Project")
 
-1050:           .MakeUpCompositeHierarchy("Projects", "Tasks per Project", New TCubeHierarchy() {newHierarchy, newHierarchy1})
+1050:           .MakeUpCompositeHierarchy("Projects", "Tasks per Project", New TCubeHierarchy() {objProjectHierarchy, objActivityHierarchy})
 
 1060:           .AddDimension("Reported By")
 1070:           .AddHierarchy("Reported By", objTable, "ReportedBy", "", "Reported By")
