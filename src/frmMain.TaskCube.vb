@@ -28,9 +28,9 @@ Partial Public Class frmMain
         ' reached, so the labels on the lines below are what make the reported location useful.
         On Error GoTo ErrHandler
 110:
-140:    Dim TDimHier As TCubeHierarchy
-150:    Dim MyTree As TCubeHierarchy
-160:    Dim TMeasure As TCubeMeasure
+140:    Dim objActivityHierarchy As TCubeHierarchy
+150:    Dim objProjectHierarchy As TCubeHierarchy
+160:    Dim fieldMeasure As TCubeMeasure
 170:
 180:    Dim strCustomFieldCaption As String = ""
 
@@ -53,15 +53,15 @@ Partial Public Class frmMain
 
         ' Fill a DataSet with data from tReportedTasks table
         '=======================================================
-        Dim strEventLogQuery As String
+        Dim strSQL As String
 280:    If blnAdminModeForStatistics Then
             ' Select * is used, so every column named by a measure, hierarchy or calculated field
             ' below must exist in tReportedTasks.
-            strEventLogQuery = "Select * FROM tReportedTasks"
+            strSQL = "Select * FROM tReportedTasks"
 290:    Else
-300:        strEventLogQuery = "Select * FROM tReportedTasks where ReportedBy = ?"
+300:        strSQL = "Select * FROM tReportedTasks where ReportedBy = ?"
         End If
-340:    objMyDataAdapter = New OleDb.OleDbDataAdapter(strEventLogQuery, objMyConn)
+340:    objMyDataAdapter = New OleDb.OleDbDataAdapter(strSQL, objMyConn)
         ' OleDb binds "?" placeholders by position, not by name, so this parameter must stay the
         ' only one and "@ReportedBy" is just a label.
         If Not blnAdminModeForStatistics Then
@@ -74,7 +74,7 @@ Partial Public Class frmMain
         '=================
 360:    objMyDataAdapter.Fill(MyDs)
 370:    If MyDs.Tables.Count > 0 Then
-380:        MyTable = CType(MyDs.Tables(0), DataTable)
+380:        MyTable = MyDs.Tables(0)
             ' With no rows, loading stops here. The grid, chart and cube were already reset above,
             ' so they stay empty. Fill opens and closes the connection itself, so leaving early
             ' leaves no connection open.
@@ -95,94 +95,94 @@ Partial Public Class frmMain
 410:            '
                 ' This (ID) items is a dependent measure for AVERAGE, MAX, MIN
                 '=============================================================
-420:            TMeasure = .AddMeasure(MyTable, "ID", "Items")
-430:            TMeasure.DefaultFormat = ""
-440:            TMeasure.AggregateFunction = TFunction.Count
+420:            fieldMeasure = .AddMeasure(MyTable, "ID", "Items")
+430:            fieldMeasure.DefaultFormat = ""
+440:            fieldMeasure.AggregateFunction = TFunction.Count
                 '===============================================================================================
                 '
                 '
                 ' Total Cost. Reason: This TotalCost items is a dependent mesaure, so that we add it to the cube
                 '=================================================================================================
-460:            TMeasure = .AddMeasure(MyTable, "TotalCost", "Total Cost")
-470:            TMeasure.AggregateFunction = TFunction.Sum
-480:            TMeasure = .AddMeasure(MyTable, "TotalCost", "Cost (Average)")
-490:            TMeasure.DefaultFormat = ""
-500:            TMeasure.AggregateFunction = TFunction.Avg
-520:            TMeasure = .AddMeasure(MyTable, "TotalCost", "Cost (Max)")
-530:            TMeasure.DefaultFormat = ""
-540:            TMeasure.AggregateFunction = TFunction.Max
-560:            TMeasure = .AddMeasure(MyTable, "TotalCost", "Cost (Min)")
-570:            TMeasure.DefaultFormat = ""
-580:            TMeasure.AggregateFunction = TFunction.Min
+460:            fieldMeasure = .AddMeasure(MyTable, "TotalCost", "Total Cost")
+470:            fieldMeasure.AggregateFunction = TFunction.Sum
+480:            fieldMeasure = .AddMeasure(MyTable, "TotalCost", "Cost (Average)")
+490:            fieldMeasure.DefaultFormat = ""
+500:            fieldMeasure.AggregateFunction = TFunction.Avg
+520:            fieldMeasure = .AddMeasure(MyTable, "TotalCost", "Cost (Max)")
+530:            fieldMeasure.DefaultFormat = ""
+540:            fieldMeasure.AggregateFunction = TFunction.Max
+560:            fieldMeasure = .AddMeasure(MyTable, "TotalCost", "Cost (Min)")
+570:            fieldMeasure.DefaultFormat = ""
+580:            fieldMeasure.AggregateFunction = TFunction.Min
                 '=================================================================================================
                 '
                 ' Total Work
                 ' This TotalWork items is a dependent measure for AVERAGE, MAX, MIN
                 '==================================================================
-600:            TMeasure = .AddMeasure(MyTable, "TotalWork", "Total Work")
-610:            TMeasure.DefaultFormat = ""
-620:            TMeasure.AggregateFunction = TFunction.Sum
-640:            TMeasure = .AddCalculatedMeasure(MyTable, GetType(Double), "Total Work (hrs)")
-650:            TMeasure.DefaultFormat = ""
-660:            TMeasure.AggregateFunction = TFunction.Sum
-680:            TMeasure = .AddMeasure(MyTable, "TotalWork", "Total Work (Average)")
-690:            TMeasure.DefaultFormat = ""
-700:            TMeasure.AggregateFunction = TFunction.Avg
-720:            TMeasure = .AddMeasure(MyTable, "TotalWork", "Total Work (Max)")
-730:            TMeasure.DefaultFormat = ""
-740:            TMeasure.AggregateFunction = TFunction.Max
-760:            TMeasure = .AddMeasure(MyTable, "TotalWork", "Total Work (Min)")
-770:            TMeasure.DefaultFormat = ""
-780:            TMeasure.AggregateFunction = TFunction.Min
+600:            fieldMeasure = .AddMeasure(MyTable, "TotalWork", "Total Work")
+610:            fieldMeasure.DefaultFormat = ""
+620:            fieldMeasure.AggregateFunction = TFunction.Sum
+640:            fieldMeasure = .AddCalculatedMeasure(MyTable, GetType(Double), "Total Work (hrs)")
+650:            fieldMeasure.DefaultFormat = ""
+660:            fieldMeasure.AggregateFunction = TFunction.Sum
+680:            fieldMeasure = .AddMeasure(MyTable, "TotalWork", "Total Work (Average)")
+690:            fieldMeasure.DefaultFormat = ""
+700:            fieldMeasure.AggregateFunction = TFunction.Avg
+720:            fieldMeasure = .AddMeasure(MyTable, "TotalWork", "Total Work (Max)")
+730:            fieldMeasure.DefaultFormat = ""
+740:            fieldMeasure.AggregateFunction = TFunction.Max
+760:            fieldMeasure = .AddMeasure(MyTable, "TotalWork", "Total Work (Min)")
+770:            fieldMeasure.DefaultFormat = ""
+780:            fieldMeasure.AggregateFunction = TFunction.Min
                 '===================================================================
                 '
                 ' Actual Work
                 ' This actual work items is a dependent measure for AVERAGE, MAX, MIN
                 '=======================================================================
-800:            TMeasure = .AddMeasure(MyTable, "ActualWork", "Actual Work")
-810:            TMeasure.DefaultFormat = ""
-820:            TMeasure.AggregateFunction = TFunction.Sum
-840:            TMeasure = .AddCalculatedMeasure(MyTable, GetType(Double), "Actual Work (hrs)")
-850:            TMeasure.DefaultFormat = ""
-860:            TMeasure.AggregateFunction = TFunction.Sum
-880:            TMeasure = .AddMeasure(MyTable, "ActualWork", "Actual Work (Average)")
-890:            TMeasure.DefaultFormat = ""
-900:            TMeasure.AggregateFunction = TFunction.Avg
-920:            TMeasure = .AddMeasure(MyTable, "ActualWork", "Actual Work (Max)")
-930:            TMeasure.DefaultFormat = ""
-940:            TMeasure.AggregateFunction = TFunction.Max
-960:            TMeasure = .AddMeasure(MyTable, "ActualWork", "Actual Work (Min)")
-970:            TMeasure.DefaultFormat = ""
-980:            TMeasure.AggregateFunction = TFunction.Min
+800:            fieldMeasure = .AddMeasure(MyTable, "ActualWork", "Actual Work")
+810:            fieldMeasure.DefaultFormat = ""
+820:            fieldMeasure.AggregateFunction = TFunction.Sum
+840:            fieldMeasure = .AddCalculatedMeasure(MyTable, GetType(Double), "Actual Work (hrs)")
+850:            fieldMeasure.DefaultFormat = ""
+860:            fieldMeasure.AggregateFunction = TFunction.Sum
+880:            fieldMeasure = .AddMeasure(MyTable, "ActualWork", "Actual Work (Average)")
+890:            fieldMeasure.DefaultFormat = ""
+900:            fieldMeasure.AggregateFunction = TFunction.Avg
+920:            fieldMeasure = .AddMeasure(MyTable, "ActualWork", "Actual Work (Max)")
+930:            fieldMeasure.DefaultFormat = ""
+940:            fieldMeasure.AggregateFunction = TFunction.Max
+960:            fieldMeasure = .AddMeasure(MyTable, "ActualWork", "Actual Work (Min)")
+970:            fieldMeasure.DefaultFormat = ""
+980:            fieldMeasure.AggregateFunction = TFunction.Min
                 '========================================================================
 
                 '=================================================================================================
                 '
                 ' Total Days between Start Date and Due Date
                 '=================================================================================================
-1000:           TMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Start Date and Due Date")
-1010:           TMeasure.DefaultFormat = ""
+1000:           fieldMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Start Date and Due Date")
+1010:           fieldMeasure.DefaultFormat = ""
 
 
-1020:           TMeasure.AggregateFunction = TFunction.Sum
-1030:           TMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Start Date and Completed Date")
-1040:           TMeasure.DefaultFormat = ""
-1050:           TMeasure.AggregateFunction = TFunction.Sum
+1020:           fieldMeasure.AggregateFunction = TFunction.Sum
+1030:           fieldMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Start Date and Completed Date")
+1040:           fieldMeasure.DefaultFormat = ""
+1050:           fieldMeasure.AggregateFunction = TFunction.Sum
                 ' Evaluate Start to Reported Date (Difference between Start Date and Reported Date (When item reported))
-1070:           TMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Start Date and Reported Date")
-1080:           TMeasure.DefaultFormat = ""
-1090:           TMeasure.AggregateFunction = TFunction.Sum
-1100:           TMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Due Date and Completed Date")
-1110:           TMeasure.DefaultFormat = ""
-1120:           TMeasure.AggregateFunction = TFunction.Sum
+1070:           fieldMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Start Date and Reported Date")
+1080:           fieldMeasure.DefaultFormat = ""
+1090:           fieldMeasure.AggregateFunction = TFunction.Sum
+1100:           fieldMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Due Date and Completed Date")
+1110:           fieldMeasure.DefaultFormat = ""
+1120:           fieldMeasure.AggregateFunction = TFunction.Sum
                 ' Evaluate Due to Reported Date
-1130:           TMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Due Date and Reported Date")
-1140:           TMeasure.DefaultFormat = ""
-1150:           TMeasure.AggregateFunction = TFunction.Sum
+1130:           fieldMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Due Date and Reported Date")
+1140:           fieldMeasure.DefaultFormat = ""
+1150:           fieldMeasure.AggregateFunction = TFunction.Sum
                 'Evaluate Completed To Reported Date 
-1170:           TMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Completed Date and Reported Date")
-1180:           TMeasure.DefaultFormat = ""
-1190:           TMeasure.AggregateFunction = TFunction.Sum
+1170:           fieldMeasure = .AddCalculatedMeasure(MyTable, GetType(Long), "Days between Completed Date and Reported Date")
+1180:           fieldMeasure.DefaultFormat = ""
+1190:           fieldMeasure.AggregateFunction = TFunction.Sum
 
                 ' A missing or unreadable setting must not stop the load. Errors here only drop
                 ' that custom field measure, and every step after the failing one still runs.
@@ -196,9 +196,9 @@ Partial Public Class frmMain
 1192:                   strCustomFieldCaption = Trim(objGeneralSettings.dicList.Item("tpoTitleCustomField9"))
 1193:                   If strCustomFieldCaption = "" Then strCustomFieldCaption = "Custom Field 9"
 
-1194:                   TMeasure = .AddMeasure(MyTable, "Field9Value", strCustomFieldCaption)
-1195:                   TMeasure.DefaultFormat = ""
-1196:                   TMeasure.AggregateFunction = TFunction.Sum
+1194:                   fieldMeasure = .AddMeasure(MyTable, "Field9Value", strCustomFieldCaption)
+1195:                   fieldMeasure.DefaultFormat = ""
+1196:                   fieldMeasure.AggregateFunction = TFunction.Sum
                     End If
                 End If
 
@@ -207,9 +207,9 @@ Partial Public Class frmMain
 1199:                   strCustomFieldCaption = Trim(objGeneralSettings.dicList.Item("tpoTitleCustomField10"))
 1200:                   If strCustomFieldCaption = "" Then strCustomFieldCaption = "Custom Field 10"
 
-1201:                   TMeasure = .AddMeasure(MyTable, "Field10Value", strCustomFieldCaption)
-1202:                   TMeasure.DefaultFormat = ""
-1210:                   TMeasure.AggregateFunction = TFunction.Sum
+1201:                   fieldMeasure = .AddMeasure(MyTable, "Field10Value", strCustomFieldCaption)
+1202:                   fieldMeasure.DefaultFormat = ""
+1210:                   fieldMeasure.AggregateFunction = TFunction.Sum
                     End If
                 End If
 
@@ -228,14 +228,14 @@ Partial Public Class frmMain
 
                 ' Create Projects Hierarchy
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
-1230:           TDimHier = .AddHierarchy("Projects", MyTable, "ActivityValue", _
+1230:           objActivityHierarchy = .AddHierarchy("Projects", MyTable, "ActivityValue", _
                     "", "Activity")
-1240:           MyTree = .AddHierarchy("Projects", MyTable, "ProjectValue", _
+1240:           objProjectHierarchy = .AddHierarchy("Projects", MyTable, "ProjectValue", _
                     "", "Project")
 
                 ' Add Composite Hierarchy - Projects / Tasks
 1250:           .MakeUpCompositeHierarchy("Projects", "Tasks per Project", _
-                    New TCubeHierarchy() {MyTree, TDimHier})
+                    New TCubeHierarchy() {objProjectHierarchy, objActivityHierarchy})
                 '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
 
@@ -639,7 +639,6 @@ ErrHandler:
         ' 480 minutes is 8 hours, and with intTotalMonthHours at 160 the result is 5.
         e.Row("Reported Duration %") = (dblHours / intTotalMonthHours) * 100
         ' Clears any error skipped in this row so it does not carry over to the next call.
-        Err.Clear()
         Err.Clear()
 
         Exit Sub
