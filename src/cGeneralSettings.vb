@@ -25,12 +25,12 @@ Public Class cGeneralSettings
 160:            If GeneralTable.Rows.Count > 0 Then
 170:
 180:                Dim strKey As String
-190:                Dim strMeasureName As String
+190:                Dim strValue As String
 200:                For i As Long = 0 To GeneralTable.Rows.Count - 1
 210:                    strKey = CStr(GeneralTable.Rows(i).Item(1))
-220:                    strMeasureName = CStr(GeneralTable.Rows(i).Item(2))
+220:                    strValue = CStr(GeneralTable.Rows(i).Item(2))
 230:                    If Not dicList.ContainsKey(strKey) Then
-240:                        dicList.Add(strKey, strMeasureName)
+240:                        dicList.Add(strKey, strValue)
 250:                    End If
 260:                Next
 270:            End If

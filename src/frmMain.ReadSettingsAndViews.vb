@@ -137,11 +137,11 @@ Partial Public Class frmMain
 
 	Public Sub ShowReportGrid2Dimensions1Measure(ByVal ColDimension As String, ByVal RowDimension As String, ByVal sMeasure As String, Optional ByVal blnRow As Boolean = False)
 100:
-		' The reset runs before the handler is armed. An error inside it is not routed to L0 and
+		' The reset runs before the handler is armed. An error inside it is not routed to ErrHandler and
 		' goes to the caller.
 		ResetGrid()
 110:
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 120:
 		' Updates are batched between BeginUpdate and EndUpdate, so the grid rebuilds once rather
 		' than after each pivot step.
@@ -185,7 +185,7 @@ Partial Public Class frmMain
 320:
 		TolapGrid1.EndUpdate()
 		Exit Sub
-L0:
+ErrHandler:
 		' Erl() reports the nearest numeric label above the failing line, such as 180. The labels
 		' must stay in place for the error location to mean anything.
 		subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "fMain.ShowReportGrid2Dimensions1Measure")
@@ -194,10 +194,10 @@ L0:
 
 	Public Sub ShowReportChart2Dimensions1Measure(ByVal colDimension As String, ByVal rowDimension As String, ByVal sMeasure As String, Optional ByVal blnRow As Boolean = False)
 100:
-		' As with the grid, an error raised by the reset goes to the caller rather than to L0.
+		' As with the grid, an error raised by the reset goes to the caller rather than to ErrHandler.
 		ResetChart()
 110:
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 120:
 		TolapChart1.BeginUpdate()
 160:
@@ -238,7 +238,7 @@ L0:
 340:
 		TolapChart1.EndUpdate()
 		Exit Sub
-L0:
+ErrHandler:
 		' The chart and grid handlers pass different form-name prefixes in their location strings.
 		subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "frmMain.ShowReportChart2Dimensions1Measure")
 		TolapChart1.EndUpdate()
@@ -250,7 +250,7 @@ L0:
 	End Sub
 
 	Private Sub OpenPredefinedViews()
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 10:
 		Dim sPredefinedView As String = ""
 20:
@@ -272,7 +272,7 @@ L0:
 70:
 		End If
 		Exit Sub
-L0:
+ErrHandler:
 		subGlobalErrorHandler(Err.Description, Err.Number, Erl(), "frmMain.OpenPredefinedViews")
 	End Sub
 

@@ -366,14 +366,14 @@ subErr:
         '-----Save Measure------
         Dim objMeasure As RadarSoft.WinForms.TMeasure
         ' Holds the grid-wide MeasurePosition, which is the same for every measure of one view.
-        Dim lngLoop As Integer
+        Dim intMeasurePosition As Integer
 200:    For Each objMeasure In objMeasures
 210:        If objMeasure.IsActive Then
-211:            lngLoop = CInt(objMeasure.Grid.AxesLayout.MeasurePosition)
+211:            intMeasurePosition = CInt(objMeasure.Grid.AxesLayout.MeasurePosition)
 212:            objViewField = New cViewField()
 213:            With objViewField
 214:                .DisplayName = objMeasure.DisplayName
-215:                .MeasurePosition = lngLoop
+215:                .MeasurePosition = intMeasurePosition
 216:                If objMeasure.Visible = False Then
 217:                    .IsColumnField = True
 218:                Else

@@ -17,11 +17,11 @@ Partial Public Class frmMain
         Dim oViewField As cViewField
         ' Keyed by display name, so when two hierarchies share a name only the first one found is
         ' kept.
-        Dim olapFromCollection As cViewFields = New cViewFields
-        Dim olapDestinationCollection As cViewFields = New cViewFields
+        Dim olapHierarchyCollection As cViewFields = New cViewFields
+        Dim olapMeasureCollection As cViewFields = New cViewFields
         ' Stays Nothing if the selected tab is neither "Chart" nor "Grid". The loop over it then
         ' raises an error that lands in ErrorHand.
-        Dim oColCollection As RadarSoft.WinForms.TDimensions = Nothing
+        Dim oDimCollection As RadarSoft.WinForms.TDimensions = Nothing
         Dim oMeasCollection As RadarSoft.WinForms.TMeasures = Nothing
         ' Picks which view's Measures list supplies each measure index, and which view gets
         ' rebuilt.
@@ -31,33 +31,33 @@ Partial Public Class frmMain
         ' the body lines carry numbers.
         On Error GoTo ErrorHand
 
-10:     If CStr(tcOLAP.SelectedTab.Text) = "Chart" Then
-20:         oColCollection = Me.TolapChart1.Dimensions
+10:     If tcOLAP.SelectedTab.Text = "Chart" Then
+20:         oDimCollection = Me.TolapChart1.Dimensions
 30:         oMeasCollection = Me.TolapChart1.Measures
 35:         blnIsChart = True
-40:     ElseIf CStr(tcOLAP.SelectedTab.Text) = "Grid" Then
-50:         oColCollection = Me.TolapGrid1.Dimensions
+40:     ElseIf tcOLAP.SelectedTab.Text = "Grid" Then
+50:         oDimCollection = Me.TolapGrid1.Dimensions
 60:         oMeasCollection = Me.TolapGrid1.Measures
 65:         blnIsChart = False
 70:     End If
 
         'Добавляем колонки в коллекцию
-100:    For Each oOLAPDimension As RadarSoft.WinForms.TDimension In oColCollection
+100:    For Each oOLAPDimension As RadarSoft.WinForms.TDimension In oDimCollection
 110:        For Each oOLAPHierarchy As RadarSoft.WinForms.THierarchy In oOLAPDimension.Hierarchies
 120:            If oOLAPHierarchy.State <> RadarSoft.Common.THierarchyState.None And oOLAPHierarchy.State <> RadarSoft.Common.THierarchyState.Filtered Then
 121:                oViewField = New cViewField
 122:                With oViewField
-123:                    .DisplayName = CStr(oOLAPHierarchy.DisplayName)
+123:                    .DisplayName = oOLAPHierarchy.DisplayName
 124:                    If oOLAPDimension.Grid.AxesLayout.ColumnAxis.Contains(oOLAPHierarchy) Then
 125:                        .IsColumnField = True
-126:                        .IndexNumber = CInt(oOLAPDimension.Grid.AxesLayout.ColumnAxis.IndexOf(oOLAPHierarchy))
+126:                        .IndexNumber = oOLAPDimension.Grid.AxesLayout.ColumnAxis.IndexOf(oOLAPHierarchy)
 127:                    ElseIf oOLAPDimension.Grid.AxesLayout.RowAxis.Contains(oOLAPHierarchy) Then
 128:                        .IsColumnField = False
-129:                        .IndexNumber = CInt(oOLAPDimension.Grid.AxesLayout.RowAxis.IndexOf(oOLAPHierarchy))
+129:                        .IndexNumber = oOLAPDimension.Grid.AxesLayout.RowAxis.IndexOf(oOLAPHierarchy)
                         End If
                     End With
-130:                If olapFromCollection.dicList.Contains(oViewField.DisplayName) = False Then
-140:                    olapFromCollection.dicList.Add(oViewField, oViewField.DisplayName)
+130:                If olapHierarchyCollection.dicList.Contains(oViewField.DisplayName) = False Then
+140:                    olapHierarchyCollection.dicList.Add(oViewField, oViewField.DisplayName)
 150:                End If
 170:            End If
 180:        Next
@@ -70,38 +70,38 @@ Partial Public Class frmMain
 211:            MeasurePosition = oOLAPMeasure.Grid.AxesLayout.MeasurePosition
 212:            oViewField = New cViewField
 213:            With oViewField
-214:                .DisplayName = CStr(oOLAPMeasure.DisplayName)
-215:                .MeasurePosition = CInt(MeasurePosition)
+214:                .DisplayName = oOLAPMeasure.DisplayName
+215:                .MeasurePosition = MeasurePosition
 216:                If oOLAPMeasure.Visible = False Then
 217:                    .IsColumnField = True
 218:                Else
 219:                    .IsColumnField = False
 220:                End If
 221:                If blnIsChart = True Then
-222:                    .IndexNumber = CInt(Me.TolapChart1.Measures.IndexOf(oOLAPMeasure))
+222:                    .IndexNumber = Me.TolapChart1.Measures.IndexOf(oOLAPMeasure)
 223:                Else
-224:                    .IndexNumber = CInt(Me.TolapGrid1.Measures.IndexOf(oOLAPMeasure))
+224:                    .IndexNumber = Me.TolapGrid1.Measures.IndexOf(oOLAPMeasure)
 225:                End If
 226:            End With
-230:            If olapDestinationCollection.dicList.Contains(oViewField.DisplayName) = False Then
-240:                olapDestinationCollection.dicList.Add(oViewField, oViewField.DisplayName)
+230:            If olapMeasureCollection.dicList.Contains(oViewField.DisplayName) = False Then
+240:                olapMeasureCollection.dicList.Add(oViewField, oViewField.DisplayName)
 250:            End If
 260:        End If
 270:    Next
 
         '----- Показываем отчет -----
-400:    If olapFromCollection.dicList.Count > 0 And olapDestinationCollection.dicList.Count > 0 Then
+400:    If olapHierarchyCollection.dicList.Count > 0 And olapMeasureCollection.dicList.Count > 0 Then
 401:        If blnIsChart = True Then
-402:            Me.ShowReportGridDynamic(olapFromCollection, olapDestinationCollection, blnIsChart)
+402:            Me.ShowReportGridDynamic(olapHierarchyCollection, olapMeasureCollection, blnIsChart)
 403:            Me.tcOLAP.SelectedIndex = 0
             Else
-410:            Me.ShowReportChartDynamic(olapFromCollection, olapDestinationCollection, blnIsChart)
+410:            Me.ShowReportChartDynamic(olapHierarchyCollection, olapMeasureCollection, blnIsChart)
 411:            Me.tcOLAP.SelectedIndex = 1
             End If
 420:    End If
 
-430:    olapFromCollection = Nothing
-440:    olapDestinationCollection = Nothing
+430:    olapHierarchyCollection = Nothing
+440:    olapMeasureCollection = Nothing
 
         Exit Sub
 ErrorHand:
@@ -345,7 +345,7 @@ ErrorHand:
         Dim strFontFamilyName As String = CStr(arrSplit(0))
         ' Val reads the size with "." as the decimal separator, as FontToString writes it.
         Dim floatFontSize As Single = Val(arrSplit(1))
-        Dim strFontStyle As Integer = CInt(arrSplit(2))
-        Return New Font(strFontFamilyName, floatFontSize, CType(strFontStyle, FontStyle), CType(CInt(arrSplit(3)), GraphicsUnit))
+        Dim intFontStyle As Integer = CInt(arrSplit(2))
+        Return New Font(strFontFamilyName, floatFontSize, CType(intFontStyle, FontStyle), CType(CInt(arrSplit(3)), GraphicsUnit))
     End Function
 End Class
