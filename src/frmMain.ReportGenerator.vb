@@ -4,7 +4,6 @@ Option Explicit On
 
 Imports RadarSoft.WinForms.GridChart
 Imports RadarSoft.WinForms.Grid
-Imports RadarSoft.CommonChart
 Imports System.ComponentModel
 Imports System.Threading
 Imports vb = Microsoft.VisualBasic
@@ -13,15 +12,6 @@ Imports vb = Microsoft.VisualBasic
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
-
-#Region "Class Definitions"
-
-    'Add an instance for the general settings class
-
-    'Boolean value to decide whether to run the task or test the templates
-
-
-    '------------------------------------------------------------------------------
 
 #Region "Report generator"
 
@@ -259,8 +249,6 @@ Err_Handler:
                       "fMain.subGridreports")
         Exit Sub
     End Sub
-#End Region
-
 #End Region
 
 End Class

@@ -3,7 +3,6 @@ Imports System.ComponentModel
 Imports System.IO
 Imports System.Xml
 Imports RadarSoft.Common
-Imports RadarSoft.WinForms.Chart.TChart
 Imports RadarSoft.WinForms.GridChart
 Imports RadarSoft.WinForms.Grid
 Imports RadarSoft.WinForms

@@ -13,10 +13,6 @@ Imports Microsoft.Win32
 Partial Public Class frmMain
    Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
 #Region " functions for working with the registry "
    ''' -----------------------------------------------------------------------------
    ''' <summary>
