@@ -240,8 +240,6 @@ subErr:
         ' Never set to True here. The grid therefore gets the stored axes as they are, and the
         ' chart gets rows and columns swapped.
         Dim blnChartMode As Boolean = False
-        Dim strReportName As String = ""
-        Dim strFieldName As String = ""
 
         'Err Handle
         On Error GoTo subErr
@@ -437,7 +435,6 @@ subErr:
         Dim objXMLAttValue2 As XmlAttribute
         Dim objViewField As cViewField
         Dim objLoopItem As Object
-        Dim strDirectory As String = ""
 
         ' Returns before the error handler is set, so an empty path is silently ignored.
         If strFullReportPath = "" Then
